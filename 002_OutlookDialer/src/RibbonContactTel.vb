@@ -94,16 +94,19 @@ Public Class RibbonContactTel
     End Sub
 
     ''' <summary>
-    ''' The menu is dynamic, so it is rebuilt each time it opens. It reads the active explorer's
-    ''' selection, which may differ from the contact shown in this window. An empty selection leaves
-    ''' the menu empty.
+    ''' The menu is dynamic, so it is rebuilt each time it opens. It reads this ribbon's own window:
+    ''' the contact that a contact window shows, or the selection of a main window. An empty
+    ''' selection leaves the menu empty.
     ''' </summary>
     Private Sub mnuTel_ItemsLoading(sender As Object, e As RibbonControlEventArgs) Handles mnuTel.ItemsLoading
-        Dim sel As Microsoft.Office.Interop.Outlook.Selection
-        Dim app As New Microsoft.Office.Interop.Outlook.Application
+        Dim sel As Object
         Dim count As Integer
 
-        sel = app.ActiveExplorer.Selection
+        If TypeOf Me.Context Is Microsoft.Office.Interop.Outlook.Inspector Then
+            sel = New Collection From {Me.Context.CurrentItem}
+        Else
+            sel = Me.Context.Selection
+        End If
         count = sel.Count
 
         ' Without this, buttons from earlier openings would pile up.

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The add-in class that Outlook starts. The work is done by the ribbons, which reach Outlook
-''' through their own Application.
+''' through the window that shows them.
 ''' </summary>
 <Microsoft.VisualStudio.Tools.Applications.Runtime.StartupObject(0)>
 Public NotInheritable Class ThisAddIn

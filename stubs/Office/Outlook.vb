@@ -1,5 +1,6 @@
 ' Stand-in for Outlook's object model (Microsoft.Office.Interop.Outlook): the active explorer and the
-' items selected in it. Every New Application attaches to the one running Outlook, as COM does.
+' items selected in it, and an item's own window. Every New Application attaches to the one running
+' Outlook, as COM does.
 Namespace Microsoft.Office.Interop.Outlook
 
   Public Class Application
@@ -50,7 +51,15 @@ Namespace Microsoft.Office.Interop.Outlook
   Public Class MailItem
   End Class
 
+  ''' <summary>
+  ''' The window of one item, opened by the user.
+  ''' </summary>
   Public Class Inspector
+    Public ReadOnly Property CurrentItem As Object
+
+    Public Sub New(ByVal item As Object)
+      CurrentItem = item
+    End Sub
   End Class
 
 End Namespace

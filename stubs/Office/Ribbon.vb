@@ -62,6 +62,16 @@ Namespace Microsoft.Office.Tools.Ribbon
     Public Property RibbonType As String
     Public ReadOnly Property Tabs As New List(Of RibbonTab)
     Protected ReadOnly Property Factory As RibbonFactory
+    Friend window As Object
+
+    ''' <summary>
+    ''' The Outlook window (Explorer or Inspector) that shows this ribbon; Nothing in other hosts.
+    ''' </summary>
+    Public ReadOnly Property Context As Object
+      Get
+        Return window
+      End Get
+    End Property
 
     Public Event Load(ByVal sender As Object, ByVal e As RibbonUIEventArgs)
 

@@ -1,6 +1,7 @@
 ' Stand-in for Outlook as a program: starts the Outlook stand-in, loads OutlookDialer beside it
-' through the host's part, selects the items, opens the ダイヤル発信 menu of the contact window's or
-' the main window's ribbon, prints its buttons and clicks each:
+' through the host's part and selects the items in the main window. For contact, it opens each
+' contact's window and the ダイヤル発信 menu of its ribbon; for explorer, the ダイヤル発信 menu of the
+' main window's ribbon. It prints each menu's buttons and clicks each:
 '   Outlook contact|explorer ITEM...   an ITEM is "business;home;mobile" (any may be empty) or mail
 Imports Microsoft.Office.Interop.Outlook
 Imports Microsoft.Office.Tools.Ribbon
@@ -12,25 +13,34 @@ Module Outlook
       Return 2
     End If
     Dim app As New Application
-    Dim host As New OfficeStandIn.AddInHost(Reflection.Assembly.Load("OutlookDialer"), app)
+    Dim host As New OfficeStandIn.AddInHost(Reflection.Assembly.Load("OutlookDialer"), app, app.ActiveExplorer)
     app.ActiveExplorer.ClearSelection()
     For Each item As String In args.Skip(1)
       If item = "mail" Then
         app.ActiveExplorer.AddToSelection(New MailItem)
       Else
         Dim numbers As String() = (item & ";;").Split(";"c)
-        app.ActiveExplorer.AddToSelection(New ContactItem With {.BusinessTelephoneNumber = numbers(0),
-          .HomeTelephoneNumber = numbers(1), .MobileTelephoneNumber = numbers(2)})
+        Dim contact As New ContactItem With {.BusinessTelephoneNumber = numbers(0),
+          .HomeTelephoneNumber = numbers(1), .MobileTelephoneNumber = numbers(2)}
+        app.ActiveExplorer.AddToSelection(contact)
+        If args(0) = "contact" Then
+          Dim window As New Inspector(contact)
+          host.OpenWindow(window)
+          Dial(host.FindControl("TabContact", "電話", "ダイヤル発信", window))
+        End If
       End If
     Next
-    Dim menu As RibbonMenu = host.FindControl(If(args(0) = "contact", "TabContact", "TabContacts"), "電話", "ダイヤル発信")
+    If args(0) = "explorer" Then Dial(host.FindControl("TabContacts", "電話", "ダイヤル発信", app.ActiveExplorer))
+    host.Close()
+    Return 0
+  End Function
+
+  Private Sub Dial(ByVal menu As RibbonMenu)
     Dim buttons As RibbonControl() = menu.Open().ToArray()
     Console.WriteLine("ダイヤル発信: " & buttons.Length & " buttons")
     For Each button As RibbonButton In buttons
       Console.WriteLine("  click " & button.Label)
       button.PerformClick()
     Next
-    host.Close()
-    Return 0
-  End Function
+  End Sub
 End Module
