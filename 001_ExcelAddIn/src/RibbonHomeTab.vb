@@ -103,7 +103,7 @@ Public Class RibbonHomeTab
   ''' displayed Text, so the two can differ when a number format changes what is shown.
   ''' </summary>
   Private Sub btnDial_Click(ByVal sender As System.Object, ByVal e As RibbonControlEventArgs) Handles btnDial.Click
-    Dim objSheet As Microsoft.Office.Interop.Excel.Worksheet = CType(Globals.ThisAddIn.Application.ActiveSheet, Microsoft.Office.Interop.Excel.Worksheet)
+    Dim objSheet As Microsoft.Office.Interop.Excel.Worksheet = TryCast(Globals.ThisAddIn.Application.ActiveSheet, Microsoft.Office.Interop.Excel.Worksheet)
     Dim objCell As Microsoft.Office.Interop.Excel.Range = Globals.ThisAddIn.Application.ActiveWindow.ActiveCell
 
     Dim setDir As String = AppDomain.CurrentDomain.SetupInformation.ApplicationBase
