@@ -29,16 +29,16 @@ Public NotInheritable Class ThisAddIn
 
   Private Sub ThisAddIn_Startup() Handles Me.Startup
 
-    Dim clikctoDialType As Microsoft.Office.Core.MsoControlType = Microsoft.Office.Core.MsoControlType.msoControlButton
+    Dim clickToDialType As Microsoft.Office.Core.MsoControlType = Microsoft.Office.Core.MsoControlType.msoControlButton
     ' Marks the current first item as starting a group, then inserts the new item before it at
     ' index 1. This puts a separator between the new item and the built-in ones.
     If Common.IniGetPosition() = 0 Then
       Me.Application.CommandBars("Cell").Controls(1).BeginGroup = True
       ' Temporary is True, so Excel discards the item when it closes and does not save it into the
       ' menu setup. Shutdown removes nothing.
-      ClickToDial = Me.Application.CommandBars("Cell").Controls.Add(clikctoDialType, , , 1, True)
+      ClickToDial = Me.Application.CommandBars("Cell").Controls.Add(clickToDialType, , , 1, True)
     Else
-      ClickToDial = Me.Application.CommandBars("Cell").Controls.Add(clikctoDialType, , , , True)
+      ClickToDial = Me.Application.CommandBars("Cell").Controls.Add(clickToDialType, , , , True)
     End If
 
     ClickToDial.Style = Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption
