@@ -105,7 +105,7 @@ Public NotInheritable Class ThisAddIn
 
   <System.Diagnostics.DebuggerNonUserCode(), System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)> _
   Public Sub New(ByVal factory As Global.Microsoft.Office.Tools.Excel.ApplicationFactory, ByVal serviceProvider As System.IServiceProvider)
-    MyBase.New(CType(factory, Global.Microsoft.Office.Tools.Factory), serviceProvider, "AddIn", "ThisAddIn")
+    MyBase.New(factory, serviceProvider, "AddIn", "ThisAddIn")
     ' Must be set here, before any ribbon is built, because the ribbon constructor and
     ' Globals.Ribbons both use it.
     Globals.Factory = factory
