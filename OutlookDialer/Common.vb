@@ -95,16 +95,13 @@ Public Class Common
 
     'IniGetDialog
     Public Shared Function IniGetDialog() As Integer
-        Dim ret As Integer
-
         If Not File.Exists(iniDataPath) Then
             Directory.CreateDirectory(iniDataPath)
         End If
 
         ' Only 1 makes btnTel_Click ask before dialing. A missing key gives 0, so there is no
         ' prompt.
-        ret = GetPrivateProfileInt("pc", "dialog", 0, iniDataName)
-        IniGetDialog = ret
+        IniGetDialog = GetPrivateProfileInt("pc", "dialog", 0, iniDataName)
     End Function
 
     'IniGetPcip
@@ -123,15 +120,12 @@ Public Class Common
 
     'IniGetPosition
     Public Shared Function IniGetPosition() As Integer
-        Dim ret As Integer
-
         If Not File.Exists(iniDataPath) Then
             Directory.CreateDirectory(iniDataPath)
         End If
 
         ' A missing key gives 1.
-        ret = GetPrivateProfileInt("pc", "position", 1, iniDataName)
-        IniGetPosition = ret
+        IniGetPosition = GetPrivateProfileInt("pc", "position", 1, iniDataName)
     End Function
 
     'IniGetTelip
@@ -219,15 +213,12 @@ Public Class Common
 
     'IniGetSipPort
     Public Shared Function IniGetSipPort() As Integer
-        Dim ret As Int32
-
         If Not File.Exists(iniDataPath) Then
             Directory.CreateDirectory(iniDataPath)
         End If
 
         ' A missing or empty key gives 5038.
-        ret = GetPrivateProfileInt("sip", "port", 5038, iniDataName)
-        IniGetSipPort = ret
+        IniGetSipPort = GetPrivateProfileInt("sip", "port", 5038, iniDataName)
     End Function
 
     'IniGetAlertInfo
@@ -260,125 +251,80 @@ Public Class Common
 
     'IniSetKey
     Public Shared Function IniSetKey(key As String, setvalue As String) As Int32
-        Dim ret As Int32
-
         ' setvalue must not be Nothing because Trim is called on it. The API returns nonzero on
         ' success and 0 on failure. Unlike the getters, no setter creates the data folder first.
-        ret = WritePrivateProfileString(key, "key", setvalue.Trim, iniRegiName)
-        IniSetKey = ret
+        IniSetKey = WritePrivateProfileString(key, "key", setvalue.Trim, iniRegiName)
     End Function
 
     'IniSetDefaultIcon
     Public Shared Function IniSetDefaultIcon(key As String, setvalue As String) As Int32
-        Dim ret As Int32
-
-        ret = WritePrivateProfileString(key, "defaultIcon", setvalue.Trim, iniRegiName)
-        IniSetDefaultIcon = ret
+        IniSetDefaultIcon = WritePrivateProfileString(key, "defaultIcon", setvalue.Trim, iniRegiName)
     End Function
 
     'IniSetCommand
     Public Shared Function IniSetCommand(key As String, setvalue As String) As Int32
-        Dim ret As Int32
-
-        ret = WritePrivateProfileString(key, "command", setvalue.Trim, iniRegiName)
-        IniSetCommand = ret
+        IniSetCommand = WritePrivateProfileString(key, "command", setvalue.Trim, iniRegiName)
     End Function
 
     'IniSetDialog
     Public Shared Function IniSetDialog(setvalue As String) As Int32
-        Dim ret As Int32
-
         ' Stored as text but read back with GetPrivateProfileInt, so only "1" turns confirmation
         ' on.
-        ret = WritePrivateProfileString("pc", "dialog", setvalue.Trim, iniDataName)
-        IniSetDialog = ret
+        IniSetDialog = WritePrivateProfileString("pc", "dialog", setvalue.Trim, iniDataName)
     End Function
 
     'IniSetPcip
     Public Shared Function IniSetPcip(setvalue As String) As Int32
-        Dim ret As Int32
-
-        ret = WritePrivateProfileString("pc", "ip", setvalue.Trim, iniDataName)
-        IniSetPcip = ret
+        IniSetPcip = WritePrivateProfileString("pc", "ip", setvalue.Trim, iniDataName)
     End Function
 
     'IniSetPosition
     Public Shared Function IniSetPosition(setvalue As String) As Int32
-        Dim ret As Int32
-
-        ret = WritePrivateProfileString("pc", "position", setvalue.Trim, iniDataName)
-        IniSetPosition = ret
+        IniSetPosition = WritePrivateProfileString("pc", "position", setvalue.Trim, iniDataName)
     End Function
 
     'IniSetTelip
     Public Shared Function IniSetTelip(setvalue As String) As Int32
-        Dim ret As Int32
-
-        ret = WritePrivateProfileString("tel", "ip", setvalue.Trim, iniDataName)
-        IniSetTelip = ret
+        IniSetTelip = WritePrivateProfileString("tel", "ip", setvalue.Trim, iniDataName)
     End Function
 
     'IniSetTelno
     Public Shared Function IniSetTelno(setvalue As String) As Int32
-        Dim ret As Int32
-
-        ret = WritePrivateProfileString("tel", "exten", setvalue.Trim, iniDataName)
-        IniSetTelno = ret
+        IniSetTelno = WritePrivateProfileString("tel", "exten", setvalue.Trim, iniDataName)
     End Function
 
     'IniSetContext
     Public Shared Function IniSetContext(setvalue As String) As Int32
-        Dim ret As Int32
-
-        ret = WritePrivateProfileString("tel", "context", setvalue.Trim, iniDataName)
-        IniSetContext = ret
+        IniSetContext = WritePrivateProfileString("tel", "context", setvalue.Trim, iniDataName)
     End Function
 
     'IniSetSipip
     Public Shared Function IniSetSipip(setvalue As String) As Int32
-        Dim ret As Int32
-
-        ret = WritePrivateProfileString("sip", "ip", setvalue.Trim, iniDataName)
-        IniSetSipip = ret
+        IniSetSipip = WritePrivateProfileString("sip", "ip", setvalue.Trim, iniDataName)
     End Function
 
     'IniSetSipUser
     Public Shared Function IniSetSipUser(setvalue As String) As Int32
-        Dim ret As Int32
-
-        ret = WritePrivateProfileString("sip", "user", setvalue.Trim, iniDataName)
-        IniSetSipUser = ret
+        IniSetSipUser = WritePrivateProfileString("sip", "user", setvalue.Trim, iniDataName)
     End Function
 
     'IniSetSipPass
     Public Shared Function IniSetSipPass(setvalue As String) As Int32
-        Dim ret As Int32
-
-        ret = WritePrivateProfileString("sip", "password", setvalue.Trim, iniDataName)
-        IniSetSipPass = ret
+        IniSetSipPass = WritePrivateProfileString("sip", "password", setvalue.Trim, iniDataName)
     End Function
 
     'IniSetSipPort
     Public Shared Function IniSetSipPort(setvalue As String) As Int32
-        Dim ret As Int32
-
-        ret = WritePrivateProfileString("sip", "port", setvalue.Trim, iniDataName)
-        IniSetSipPort = ret
+        IniSetSipPort = WritePrivateProfileString("sip", "port", setvalue.Trim, iniDataName)
     End Function
 
     'IniSetAlertInfo
     Public Shared Function IniSetAlertInfo(setvalue As String) As Int32
-        Dim ret As Int32
-
-        ret = WritePrivateProfileString("sip", "alertinfo", setvalue.Trim, iniDataName)
-        IniSetAlertInfo = ret
+        IniSetAlertInfo = WritePrivateProfileString("sip", "alertinfo", setvalue.Trim, iniDataName)
     End Function
 
     'IniSetPrefix
     Public Shared Function IniSetPrefix(setvalue As String) As Int32
-        Dim ret As Int32
-
-        ret = WritePrivateProfileString("plan", "prefix", setvalue.Trim, iniDataName)
-        IniSetPrefix = ret
+        IniSetPrefix = WritePrivateProfileString("plan", "prefix", setvalue.Trim, iniDataName)
     End Function
 End Class
