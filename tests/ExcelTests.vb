@@ -7,7 +7,8 @@ Imports OfficeStandIn
 Imports Xunit
 
 ''' <summary>
-''' E1, E2, E3 and the dial rules, through ThisAddIn as the host stand-in loads it.
+''' The cell menu item at start-up, dialing from it and from the Home tab, and the dial rules, through
+''' ThisAddIn as the host stand-in loads it.
 ''' </summary>
 Public Class ExcelTests
   Inherits KeepsSettings

@@ -5,8 +5,8 @@ Imports OfficeStandIn
 Imports Xunit
 
 ''' <summary>
-''' O1, O2, O3 and the dial rules of RibbonContactTel's handler, through ThisAddIn as the host
-''' stand-in loads it.
+''' The contact and main window menus, dialing from them, and the dial rules of RibbonContactTel's
+''' handler, through ThisAddIn as the host stand-in loads it.
 ''' </summary>
 Public Class OutlookTests
   Inherits KeepsSettings

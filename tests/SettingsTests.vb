@@ -2,7 +2,7 @@ Imports System.IO
 Imports Xunit
 
 ''' <summary>
-''' C1, through each part's own Common.
+''' Settings, through each part's own Common.
 ''' </summary>
 Public Class SettingsTests
   Inherits KeepsSettings
