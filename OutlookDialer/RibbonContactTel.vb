@@ -100,20 +100,18 @@ Public Class RibbonContactTel
     ''' </summary>
     Private Sub mnuTel_ItemsLoading(sender As Object, e As RibbonControlEventArgs) Handles mnuTel.ItemsLoading
         Dim sel As Object
-        Dim count As Integer
 
         If TypeOf Me.Context Is Microsoft.Office.Interop.Outlook.Inspector Then
             sel = New Collection From {Me.Context.CurrentItem}
         Else
             sel = Me.Context.Selection
         End If
-        count = sel.Count
 
         ' Without this, buttons from earlier openings would pile up.
         Me.mnuTel.Items.Clear()     'ボタンクリア
 
         ' Outlook collections are 1-based.
-        For i As Int32 = 1 To count
+        For i As Int32 = 1 To sel.Count
 
             ' Non-contact items in the selection add no buttons.
             If TypeOf sel.Item(i) Is Microsoft.Office.Interop.Outlook.ContactItem Then
