@@ -106,14 +106,14 @@ Public Class RibbonHomeTab
     Dim objSheet As Microsoft.Office.Interop.Excel.Worksheet = TryCast(Globals.ThisAddIn.Application.ActiveSheet, Microsoft.Office.Interop.Excel.Worksheet)
     Dim objCell As Microsoft.Office.Interop.Excel.Range = Globals.ThisAddIn.Application.ActiveWindow.ActiveCell
 
-    Dim setDir As String = AppDomain.CurrentDomain.SetupInformation.ApplicationBase
+    Dim exefile As String = AppDomain.CurrentDomain.SetupInformation.ApplicationBase
     Dim setNo As String = ""
 
     ' The dialer path is the add-in folder, then the configured method, then "Dialer.exe".
-    setDir = setDir & Common.IniGetMethod & "Dialer.exe"
+    exefile = exefile & Common.IniGetMethod & "Dialer.exe"
 
-    If System.IO.File.Exists(setDir) = False Then
-      MsgBox("必要なアプリケーションが見つかりません。再インストールを行ってください。" & vbCrLf & setDir)
+    If System.IO.File.Exists(exefile) = False Then
+      MsgBox("必要なアプリケーションが見つかりません。再インストールを行ってください。" & vbCrLf & exefile)
       Return
     End If
 
@@ -125,12 +125,12 @@ Public Class RibbonHomeTab
         If Common.IniGetDialog() = 1 Then
           If MsgBox("ダイヤル [" & setNo & "] に発信します。", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
             ' Only the digits 0-9 are passed, so the argument needs no quoting.
-            Process.Start(setDir, setNo)
+            Process.Start(exefile, setNo)
           Else
             Return
           End If
         Else
-          Process.Start(setDir, setNo)
+          Process.Start(exefile, setNo)
         End If
       End If
     End If

@@ -65,13 +65,13 @@ Public NotInheritable Class ThisAddIn
   ''' empty cell.
   ''' </summary>
   Private Sub ClickToDial_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles ClickToDial.Click
-    Dim setDir As String = AppDomain.CurrentDomain.SetupInformation.ApplicationBase
+    Dim exefile As String = AppDomain.CurrentDomain.SetupInformation.ApplicationBase
     Dim setNo As String = ""
 
-    setDir = setDir & Common.IniGetMethod & "Dialer.exe"
+    exefile = exefile & Common.IniGetMethod & "Dialer.exe"
 
-    If System.IO.File.Exists(setDir) = False Then
-      MsgBox("必要なアプリケーションが見つかりません。再インストールを行ってください。" & vbCrLf & setDir)
+    If System.IO.File.Exists(exefile) = False Then
+      MsgBox("必要なアプリケーションが見つかりません。再インストールを行ってください。" & vbCrLf & exefile)
       Return
     End If
 
@@ -83,12 +83,12 @@ Public NotInheritable Class ThisAddIn
       ' Confirms only when the dialog setting is 1. Choosing No returns without dialing.
       If Common.IniGetDialog() = 1 Then
         If MsgBox("ダイヤル [" & setNo & "] に発信します。", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-          Process.Start(setDir, setNo)
+          Process.Start(exefile, setNo)
         Else
           Return
         End If
       Else
-        Process.Start(setDir, setNo)
+        Process.Start(exefile, setNo)
       End If
     End If
 
